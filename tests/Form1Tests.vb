@@ -48,6 +48,11 @@ Public Class Form1Tests
         Assert.Throws(Of Fermo)(Sub() Clicca("Button1"))
     End Sub
 
+    ''' <summary>True for the InputBoxes that ControllaRisposta opens, titled "domanda n. ".</summary>
+    Private Shared Function EDomanda(d As Form) As Boolean
+        Return d.Text.StartsWith("domanda n. ")
+    End Function
+
     ''' <summary>The question's own text, as the InputBox shows it.</summary>
     Private Shared Function Domanda(d As Form) As String
         Return d.Controls.OfType(Of Label)().First().Text
@@ -89,7 +94,7 @@ Public Class Form1Tests
         Dim operazioni3 As New List(Of String)
         Dim domande = 0
         Guida(Function(d)
-                  If d.Text.StartsWith("domanda n. ") Then
+                  If EDomanda(d) Then
                       domande += 1
                       If domande <= 10 Then Assert.Contains("Ecco la risposta: " & vbCrLf & giuste(domande - 1) & vbCrLf, Testo("Label7"))
                       If domande = 1 Then schema = Testo("lbSchema1") & Testo("lbSchema2") & Testo("lbSchema3")
@@ -127,7 +132,7 @@ Public Class Form1Tests
         Dim risposte1 As New Queue(Of String)({"NO", "-", "8", "8", "x", "80", "80", "+", "280", "x=((18-10)*10)+200", "x=((18-10)*10)+200"})
         Dim schema As String() = Nothing
         Guida(Function(d)
-                  If Not d.Text.StartsWith("domanda n. ") Then
+                  If Not EDomanda(d) Then
                       If schema Is Nothing AndAlso risposte1.Count = 0 Then schema = {Testo("lbSchema1"), Testo("lbSchema2"), Testo("lbSchema3")}
                       Return ""
                   End If
@@ -144,7 +149,7 @@ Public Class Form1Tests
     Public Sub WrongAnswersCostTenThenShowTheAnswerAndTheThirdMovesOn()
         Dim visti As New List(Of String())
         Guida(Function(d)
-                  If Not d.Text.StartsWith("domanda n. ") Then Return ""
+                  If Not EDomanda(d) Then Return ""
                   visti.Add({d.Text, Testo("Label4"), Testo("Label7"), Testo("Label6")})
                   If visti.Count = 5 Then Throw New Fermo()
                   Return {"NO", "5", "6", "7"}(visti.Count - 1)
@@ -163,7 +168,7 @@ Public Class Form1Tests
         Dim aiuto As String = Nothing
         Dim n = 0
         Guida(Function(d)
-                  If Not d.Text.StartsWith("domanda n. ") Then Return ""
+                  If Not EDomanda(d) Then Return ""
                   n += 1
                   If n = 3 Then aiuto = Testo("Label7")
                   If n = 4 Then Throw New Fermo()
@@ -177,7 +182,7 @@ Public Class Form1Tests
     Public Sub AnEmptyAnswerAsksTheSameQuestionAgain()
         Dim visti As New List(Of String)
         Guida(Function(d)
-                  If Not d.Text.StartsWith("domanda n. ") Then Return ""
+                  If Not EDomanda(d) Then Return ""
                   visti.Add(d.Text & Testo("Label6"))
                   If visti.Count = 4 Then Throw New Fermo()
                   Return {"NO", "", "-"}(visti.Count - 1)
