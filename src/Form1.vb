@@ -188,7 +188,7 @@ Public Class Form1
     ''' </summary>
     Sub domande()
         giusto = paroleProblema1(63)
-        quesito = "operazione con " & "" & paroleProblema1(13 + giri) & vbCrLf & "(+ - x : ) ?"
+        quesito = "operazione con " & paroleProblema1(13 + giri) & vbCrLf & "(+ - x : ) ?"
         ControllaRisposta()
         giusto = paroleProblema1(9 + giri)
         quesito = "risultato di " + paroleProblema1(16 + giri) + paroleProblema1(63) & paroleProblema1(17 + giri)
@@ -202,7 +202,7 @@ Public Class Form1
         ControllaRisposta()
         lbSchema2.Text = "  " & paroleProblema1(3 + giri) & vbCrLf & paroleProblema1(4 + giri) & vbCrLf & giusto & " " & paroleProblema1(5 + giri)
         giusto = paroleProblema1(64)
-        quesito = "operazione con " & "" & paroleProblema1(14 + giri) & vbCrLf & "(+ - x : ) ? "
+        quesito = "operazione con " & paroleProblema1(14 + giri) & vbCrLf & "(+ - x : ) ? "
         ControllaRisposta()
         giusto = paroleProblema1(10 + giri)
         quesito = "risultato di " + paroleProblema1(18 + giri) + paroleProblema1(64) & NUMZ
@@ -219,7 +219,7 @@ Public Class Form1
         lbSchema1.Text = paroleProblema1(0 + giri) & vbCrLf & paroleProblema1(10 + giri) & "  " & paroleProblema1(1 + giri) & vbCrLf & paroleProblema1(2 + giri)
 
         giusto = paroleProblema1(65)
-        quesito = "operazione con " & "" & paroleProblema1(15 + giri) & vbCrLf & "(+ - x : ) ? "
+        quesito = "operazione con " & paroleProblema1(15 + giri) & vbCrLf & "(+ - x : ) ? "
         ControllaRisposta()
         giusto = paroleProblema1(11 + giri)
         numx = giusto
@@ -229,7 +229,7 @@ Public Class Form1
         lbSchema1.Text = numx & "    " & paroleProblema1(0 + giri) & vbCrLf & paroleProblema1(10 + giri) & "  " & paroleProblema1(1 + giri) & vbCrLf & "  " & paroleProblema1(2 + giri)
 
         giusto = paroleProblema1(12 + giri)
-        quesito = "copia l'espressione   " + "" & paroleProblema1(12 + giri)
+        quesito = "copia l'espressione   " & paroleProblema1(12 + giri)
         ControllaRisposta()
         giusto = paroleProblema1(12 + giri)
         ' Same expected answer as before, but the prompt no longer shows the expression, so it
